@@ -108,9 +108,14 @@ Namespace Google.Apis.YouTube.v3
             <RequestParameter("part", RequestParameterType.Query)>
             Public Property Part As String
 
+            ''' <summary>
+            ''' The core raises its first progress event on the calling thread. Under Mono a handler that
+            ''' calls Control.EndInvoke on the UI thread waits forever, so the upload starts on the
+            ''' thread pool, where the core raises all its later events anyway.
+            ''' </summary>
             Public Shadows Function UploadAsync(cancellationToken As CancellationToken) As Task(Of IUploadProgress)
-                If resumeUri Is Nothing Then Return MyBase.UploadAsync(cancellationToken)
-                Return ResumeAsync(resumeUri, cancellationToken)
+                If resumeUri Is Nothing Then Return Task.Run(Function() MyBase.UploadAsync(cancellationToken))
+                Return Task.Run(Function() ResumeAsync(resumeUri, cancellationToken))
             End Function
         End Class
 
