@@ -543,6 +543,13 @@ Public Class Main
             '-- Upload video
             Await videoInsertRequest.UploadAsync(CancellationToken)
 
+            '-- Resume after a failure that videosInsertRequest_ProgressChanged found resumable
+            While bResumeUpload
+                bResumeUpload = False
+                intResumeRetries += 1
+                Await videoInsertRequest.ResumeAsync(CancellationToken)
+            End While
+
         End With
 
         '-- Set cursor back to default

@@ -134,7 +134,7 @@ Public Class YouTubeServer
                 Using reader As New StreamReader(Body(request))
                     Sessions(sessionId) = New UploadSession With {.Video = JObject.Parse(reader.ReadToEnd())}
                 End Using
-                response.AddHeader("Location", "http://" & request.Url.Authority & "/upload/youtube/v3/videos?uploadType=resumable&part=" & query("part") & "&upload_id=" & sessionId)
+                response.AddHeader("Location", "http://" & request.UserHostName & "/upload/youtube/v3/videos?uploadType=resumable&part=" & query("part") & "&upload_id=" & sessionId)
                 response.StatusCode = 200
             Case "PUT /upload/youtube/v3/videos"
                 PutChunk(request, response)
