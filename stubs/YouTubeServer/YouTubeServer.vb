@@ -131,8 +131,9 @@ Public Class YouTubeServer
                     Return
                 End If
                 Dim sessionId = NewId(20)
-                Using reader As New StreamReader(Body(request))
-                    Sessions(sessionId) = New UploadSession With {.Video = JObject.Parse(reader.ReadToEnd())}
+                ' Dates stay the strings that were sent
+                Using reader As New Newtonsoft.Json.JsonTextReader(New StreamReader(Body(request))) With {.DateParseHandling = Newtonsoft.Json.DateParseHandling.None}
+                    Sessions(sessionId) = New UploadSession With {.Video = JObject.Load(reader)}
                 End Using
                 response.AddHeader("Location", "http://" & request.UserHostName & "/upload/youtube/v3/videos?uploadType=resumable&part=" & query("part") & "&upload_id=" & sessionId)
                 response.StatusCode = 200
