@@ -68,9 +68,7 @@ Public Class YouTubeServer
             End Try
             Dim response = context.Response
             Try
-                SyncLock Videos
-                    Handle(context.Request, response)
-                End SyncLock
+                Handle(context.Request, response)
             Catch ex As Exception
                 SendError(response, 500, ex.Message)
             End Try

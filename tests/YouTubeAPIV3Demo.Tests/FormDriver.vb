@@ -51,6 +51,10 @@ Public Class FormDriver
         Return CType(uiControl.Invoke(fn), T)
     End Function
 
+    Public Sub Ui(action As Action)
+        uiControl.Invoke(action)
+    End Sub
+
     ''' <summary>
     ''' Clicks without waiting for the handler, which may open a modal dialog.
     ''' </summary>
@@ -76,8 +80,8 @@ Public Class FormDriver
     End Function
 
     ''' <summary>
-    ''' Waits for a modal dialog, answers it with the button of the result (and in the open-file
-    ''' dialog with the file name) and returns its title.
+    ''' Waits for a modal dialog, answers it with the result (the open-file dialog through its own
+    ''' buttons, after typing the file name) and returns its title.
     ''' </summary>
     Public Function Answer(result As DialogResult, Optional fileName As String = Nothing) As String
         Dim dialog As Form = Nothing
@@ -118,13 +122,12 @@ Public Class FormDriver
         SelectFile(fileName)
         ClickAndWait(Form.btnGetCredentials)
         ClickAndWait(Form.btnSelectCategory)
-        Ui(Function()
+        Ui(Sub()
                Form.txtTitle.Text = title
                Form.txtDescription.Text = "A clip of the tests"
                Form.txtKeywords.Text = "one, two,three"
                Form.cmbPrivacyStatus.SelectedIndex = 2
-               Return True
-           End Function)
+           End Sub)
         PickDate(recorded)
     End Sub
 
@@ -164,9 +167,6 @@ Public Class FormDriver
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Ui(Function()
-               Form.Dispose()
-               Return True
-           End Function)
+        Ui(AddressOf Form.Dispose)
     End Sub
 End Class

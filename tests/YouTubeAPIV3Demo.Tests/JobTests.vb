@@ -105,11 +105,10 @@ Public Class JobTests
             driver.Click(driver.Form.btnUpload)
             Assert.Equal("Enter values", driver.Answer(DialogResult.OK))
 
-            driver.Ui(Function()
+            driver.Ui(Sub()
                           driver.Form.txtTitle.Text = "Clip"
                           driver.Form.txtDateRecorded.Text = ""
-                          Return True
-                      End Function)
+                      End Sub)
             driver.Click(driver.Form.btnUpload)
             Assert.Equal("Enter values", driver.Answer(DialogResult.OK))
             Assert.Equal(sessions, FormDriver.Server.Sessions.Count)
