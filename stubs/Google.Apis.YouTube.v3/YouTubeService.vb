@@ -79,6 +79,21 @@ Namespace Google.Apis.YouTube.v3
         End Sub
     End Class
 
+    ''' <summary>
+    ''' A list request of one resource, with the parts of it to return.
+    ''' </summary>
+    Public MustInherit Class YouTubeListRequest(Of TResponse)
+        Inherits YouTubeBaseServiceRequest(Of TResponse)
+
+        Protected Sub New(service As IClientService, part As String, restPath As String)
+            MyBase.New(service, "list", "GET", restPath)
+            Me.Part = part
+        End Sub
+
+        <RequestParameter("part", RequestParameterType.Query)>
+        Public Property Part As String
+    End Class
+
     Public Class VideosResource
         Private ReadOnly service As IClientService
 
@@ -120,15 +135,11 @@ Namespace Google.Apis.YouTube.v3
         End Class
 
         Public Class ListRequest
-            Inherits YouTubeBaseServiceRequest(Of VideoListResponse)
+            Inherits YouTubeListRequest(Of VideoListResponse)
 
             Public Sub New(service As IClientService, part As String)
-                MyBase.New(service, "list", "GET", "videos")
-                Me.Part = part
+                MyBase.New(service, part, "videos")
             End Sub
-
-            <RequestParameter("part", RequestParameterType.Query)>
-            Public Property Part As String
 
             <RequestParameter("id", RequestParameterType.Query)>
             Public Property Id As String
@@ -149,15 +160,11 @@ Namespace Google.Apis.YouTube.v3
 
     Public Class ChannelsResource
         Public Class ListRequest
-            Inherits YouTubeBaseServiceRequest(Of ChannelListResponse)
+            Inherits YouTubeListRequest(Of ChannelListResponse)
 
             Public Sub New(service As IClientService, part As String)
-                MyBase.New(service, "list", "GET", "channels")
-                Me.Part = part
+                MyBase.New(service, part, "channels")
             End Sub
-
-            <RequestParameter("part", RequestParameterType.Query)>
-            Public Property Part As String
 
             <RequestParameter("mine", RequestParameterType.Query)>
             Public Property Mine As Boolean?
@@ -169,15 +176,11 @@ Namespace Google.Apis.YouTube.v3
 
     Public Class VideoCategoriesResource
         Public Class ListRequest
-            Inherits YouTubeBaseServiceRequest(Of VideoCategoryListResponse)
+            Inherits YouTubeListRequest(Of VideoCategoryListResponse)
 
             Public Sub New(service As IClientService, part As String)
-                MyBase.New(service, "list", "GET", "videoCategories")
-                Me.Part = part
+                MyBase.New(service, part, "videoCategories")
             End Sub
-
-            <RequestParameter("part", RequestParameterType.Query)>
-            Public Property Part As String
 
             <RequestParameter("hl", RequestParameterType.Query)>
             Public Property Hl As String
