@@ -31,7 +31,8 @@ Public Class Main
     Private WithEvents videoInsertRequest As VideosResource.InsertMediaUpload
     Private lngFileLength As Long = 0
     ''' <summary>
-    ''' This holds the highest percent already logged. Lower or equal values are not logged again.
+    ''' This holds the highest percent already logged for the current upload. Lower or equal values
+    ''' are not logged again.
     ''' </summary>
     Private dblProgressPercent As Double = 0.0
     Private bResumeUpload As Boolean = False
@@ -106,6 +107,7 @@ Public Class Main
 
         '-- open open file dialog to select file
         btnGetCredentials.Enabled = SelectVideoFile()
+        If Not btnGetCredentials.Enabled Then Exit Sub
 
         '-- Enable controls after selecting file
         If Not OAUth2Credential Is Nothing Then
@@ -349,7 +351,11 @@ Public Class Main
 
         End Try
 
-        ' At least one channel is required in the response. This line is outside both Try blocks.
+        ' An account without a channel gets a message and no channel details.
+        If channelListResponse.Items Is Nothing OrElse channelListResponse.Items.Count = 0 Then
+            MsgBox("No channel found for this account.", MsgBoxStyle.Exclamation, "GetChannel - Channel List Request")
+            Exit Sub
+        End If
         With channelListResponse.Items(0)
             txtChannel.Text = "Channel Name=" & .Snippet.Title
             txtChannelDescription.Text = .Snippet.Description
@@ -456,12 +462,14 @@ Public Class Main
 
             Await GetCredentials()
 
-            MsgBox(vbNewLine + "Get Credentials Succeeded" + vbNewLine)
-
             '-- If still empty then error
             If (OAUth2Credential Is Nothing) Then
-                Throw New System.Exception("Unable to retrieve/refresh credentials.")
+                MsgBox("Unable to retrieve/refresh credentials.", MsgBoxStyle.Critical, "Google Authorization")
+                Me.Cursor = Windows.Forms.Cursors.Default
+                Exit Function
             End If
+
+            MsgBox(vbNewLine + "Get Credentials Succeeded" + vbNewLine)
         End If
 
         AddToLog("Begin: ExecuteUploadProcess")
@@ -511,9 +519,10 @@ Public Class Main
             videoUpload.Snippet.CategoryId = CType(cmbCategory.SelectedItem, CategoryClass).Id
 
             '-- Create file stream
-            Dim fsVideo As IO.FileStream = New IO.FileStream(txtFilename.Text, IO.FileMode.Open)
+            Dim fsVideo As IO.FileStream = New IO.FileStream(txtFilename.Text, IO.FileMode.Open, IO.FileAccess.Read)
             ' The progress handler reads this length to compute the percent.
             lngFileLength = fsVideo.Length
+            dblProgressPercent = 0.0
 
             '-- Set cancellationtoken With1 1o clear progress display
             Dim CancellationToken As System.Threading.CancellationToken = Nothing
@@ -549,6 +558,7 @@ Public Class Main
                 intResumeRetries += 1
                 Await videoInsertRequest.ResumeAsync(CancellationToken)
             End While
+            fsVideo.Close()
 
         End With
 

@@ -1,7 +1,8 @@
 ' Stand-in for Google's sign-in and the YouTube Data API v3 server, which can't be reached from
 ' these machines. It signs the user "user" in by storing a fresh token in the Google.Apis.Auth
 ' token store, accepts only that token, and keeps its channel, videos and upload sessions while
-' it runs. Start: mono YouTubeServer.exe PORT ["channel title" ["channel description"]]
+' it runs. Start: mono YouTubeServer.exe PORT ["channel title" ["channel description"]]; an empty
+' title stands for an account that has no channel.
 Public Class YouTubeServer
 
     Private Shared ReadOnly Categories As String(,) = {
@@ -24,14 +25,15 @@ Public Class YouTubeServer
     Public ReadOnly Sessions As New Dictionary(Of String, UploadSession)
     Public ReadOnly Property BaseUri As String
     Public ReadOnly Property AccessToken As String = Guid.NewGuid().ToString("N")
+    Public ChannelTitle As String
 
     Private ReadOnly listener As New HttpListener()
-    Private ReadOnly channelTitle, channelDescription As String
+    Private ReadOnly channelDescription As String
     Private ReadOnly random As New Random()
 
     Public Sub New(port As Integer, channelTitle As String, channelDescription As String)
         Me.BaseUri = "http://127.0.0.1:" & port & "/"
-        Me.channelTitle = channelTitle
+        Me.ChannelTitle = channelTitle
         Me.channelDescription = channelDescription
         listener.Prefixes.Add(BaseUri)
     End Sub
@@ -90,8 +92,10 @@ Public Class YouTubeServer
                     Return
                 End If
                 Dim channel As New JObject From {{"kind", "youtube#channel"}, {"id", "UC" & AccessToken.Substring(0, 22)},
-                    {"snippet", New JObject From {{"title", channelTitle}, {"description", channelDescription}}}}
-                SendJson(response, 200, New JObject From {{"kind", "youtube#channelListResponse"}, {"items", New JArray(channel)}})
+                    {"snippet", New JObject From {{"title", ChannelTitle}, {"description", channelDescription}}}}
+                Dim list As New JObject From {{"kind", "youtube#channelListResponse"}}
+                If ChannelTitle <> "" Then list("items") = New JArray(channel)
+                SendJson(response, 200, list)
             Case "GET /youtube/v3/videoCategories"
                 If String.IsNullOrEmpty(query("regionCode")) Then
                     SendError(response, 400, "No filter selected. Expected one of: id, regionCode")

@@ -21,16 +21,18 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub SelectFile_EnablesCredentials_CancelDoesNot()
+    Public Sub SelectFile_EnablesCredentials_CancelEnablesNothing()
         Dim path = FormDriver.VideoFile(FormDriver.Mp4(1000))
         Using driver As New FormDriver()
             driver.SelectFile(path)
             Assert.True(driver.Ui(Function() driver.Form.btnGetCredentials.Enabled))
+            driver.ClickAndWait(driver.Form.btnGetCredentials)
+            driver.ClickAndWait(driver.Form.btnSelectCategory)
 
             driver.Click(driver.Form.btnSelectFile)
             driver.Answer(DialogResult.Cancel)
             Assert.True(driver.WaitFor(Function() driver.Form.txtFilename.Text = ""))
-            Assert.False(driver.Ui(Function() driver.Form.btnGetCredentials.Enabled))
+            Assert.False(driver.Ui(Function() driver.Form.btnGetCredentials.Enabled OrElse driver.Form.btnSelectCategory.Enabled OrElse driver.Form.btnUpload.Enabled))
         End Using
     End Sub
 
@@ -44,6 +46,21 @@ Public Class JobTests
             Assert.Equal("Channel of the tests.", driver.Ui(Function() driver.Form.txtChannelDescription.Text))
             Assert.True(driver.Ui(Function() driver.Form.btnSelectCategory.Enabled))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub GetCredentials_AccountWithoutChannel_GivesAMessage()
+        FormDriver.Server.ChannelTitle = ""
+        Try
+            Using driver As New FormDriver()
+                driver.SelectFile(FormDriver.VideoFile(FormDriver.Mp4(1000)))
+                driver.Click(driver.Form.btnGetCredentials)
+                Assert.Equal("GetChannel - Channel List Request", driver.Answer(DialogResult.OK))
+                Assert.Equal("", driver.Ui(Function() driver.Form.txtChannel.Text))
+            End Using
+        Finally
+            FormDriver.Server.ChannelTitle = "Test Channel"
+        End Try
     End Sub
 
     <Fact>
@@ -94,6 +111,11 @@ Public Class JobTests
             Assert.Equal("25", CStr(video("snippet")("categoryId")))
             Assert.Equal("unlisted", CStr(video("status")("privacyStatus")))
             Assert.Equal("2026-01-02T00:00:00.000Z", CStr(video("recordingDetails")("recordingDate")))
+
+            ' The file is let go after the upload, so it can be uploaded again
+            driver.Click(driver.Form.btnUpload)
+            Assert.True(driver.WaitFor(Function() driver.Form.txtVideoID.Text <> id))
+            Assert.Equal(bytes, FormDriver.Server.Files(driver.Ui(Function() driver.Form.txtVideoID.Text)))
         End Using
     End Sub
 
