@@ -231,7 +231,7 @@ Public Class Main
 
     End Sub
 
-    Private Sub lblStatus_Click(sender As System.Object, e As System.EventArgs) Handles btnStatus.Click
+    Private Sub btnStatus_Click(sender As System.Object, e As System.EventArgs) Handles btnStatus.Click
         '--  Get video status by Video ID
 
         txtStatus.Text = ""

@@ -1,5 +1,5 @@
 ''' <summary>
-''' One video as GetVideoStatus reports it to lblStatus_Click.
+''' One video as GetVideoStatus reports it to btnStatus_Click.
 ''' </summary>
 Public Class VideoStatusResults
     Public Property VideoID As String
