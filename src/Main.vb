@@ -614,7 +614,7 @@ Public Class Main
     Private Sub videosInsertRequest_ProgressChanged(objUploadStatus As IUploadProgress)
 
         Dim sStatus As String
-        Dim dblPercentComplete As Integer
+        Dim intPercentComplete As Integer
 
         Dim dblTemp As Double
 
@@ -647,14 +647,14 @@ Public Class Main
                     End If
 
                     ' Int truncates, so 99.9 is reported as 99.
-                    dblPercentComplete = Int(dblTemp)
+                    intPercentComplete = Int(dblTemp)
 
                     '-- Only change status line when increasing.
-                    If dblPercentComplete > CInt(Int(dblProgressPercent)) Then
+                    If intPercentComplete > CInt(Int(dblProgressPercent)) Then
 
-                        ' dblPercentComplete is at least 1 here, because it must exceed the stored
+                        ' intPercentComplete is at least 1 here, because it must exceed the stored
                         ' whole percent, which starts at 0. So "###" never formats a zero.
-                        sStatus = "Status: Uploading " & Format(dblPercentComplete, "###") & "% (" & Format(objUploadStatus.BytesSent, "###,###,###,###,###,###") & ")"
+                        sStatus = "Status: Uploading " & Format(intPercentComplete, "###") & "% (" & Format(objUploadStatus.BytesSent, "###,###,###,###,###,###") & ")"
 
                         AddToLogViaInvoke(sStatus)
                         Application.DoEvents()
@@ -766,8 +766,8 @@ Public Class Main
         Dim blnResult As Boolean = False
         Dim ytService As YouTubeService = Nothing
 
-        Dim videosListResponse = New Collections.ObjectModel.Collection(Of VideoStatusResults)
-        Dim item1 As VideoStatusResults
+        Dim statusResults = New Collections.ObjectModel.Collection(Of VideoStatusResults)
+        Dim videoResult As VideoStatusResults
 
         '-- Create YouTube service
         '-- Create YouTubeService object
@@ -817,14 +817,14 @@ Public Class Main
                 For Each item As Video In videoResponse.Items
                     Dim sTemp As String = ""
 
-                    item1 = New VideoStatusResults
+                    videoResult = New VideoStatusResults
 
                     Dim vid As Google.Apis.YouTube.v3.Data.Video = item
                     AddToLog("VideoID=" & vid.Id)
 
-                    item1.VideoID = vid.Id
-                    item1.Title = vid.Snippet.Title
-                    item1.Description = vid.Snippet.Description
+                    videoResult.VideoID = vid.Id
+                    videoResult.Title = vid.Snippet.Title
+                    videoResult.Description = vid.Snippet.Description
 
                     If Not vid.Status Is Nothing Then
 
@@ -847,7 +847,7 @@ Public Class Main
                         sTemp &= "View count: " & vid.Statistics.ViewCount.ToString() & ". "
                     End If
 
-                    item1.Status = sTemp
+                    videoResult.Status = sTemp
 
                     '-- get any Suggestion
                     sTemp = ""
@@ -892,23 +892,23 @@ Public Class Main
                     ' Suggestions are appended only when at least one of the three lists is
                     ' non-empty.
                     If sTemp.Length > 0 Then
-                        item1.Status &= vbCrLf & vbCrLf & sTemp
+                        videoResult.Status &= vbCrLf & vbCrLf & sTemp
                     End If
 
                     ' A 3000 character status is cut to 2047 characters.
-                    If item1.Status.Length > 2048 Then
-                        item1.Status = item1.Status.Substring(0, 2047)
+                    If videoResult.Status.Length > 2048 Then
+                        videoResult.Status = videoResult.Status.Substring(0, 2047)
                     End If
 
                     '-- add object
-                    videosListResponse.Add(item1)
+                    statusResults.Add(videoResult)
                 Next
 
             End If
 
         End If
 
-        Return videosListResponse
+        Return statusResults
 
     End Function
 
@@ -990,12 +990,12 @@ Public Class Main
     End Sub
 
     Private Sub SetTextBoxViaInvoke(ByRef ctl As TextBox, ByVal sx As String)
-        Dim delegateAddItem As TextBoxDelegate
+        Dim delegateSetTextBox As TextBoxDelegate
         Dim o() As Object = {ctl, sx}
 
-        delegateAddItem = New TextBoxDelegate(AddressOf Me.SetTextBoxX)
+        delegateSetTextBox = New TextBoxDelegate(AddressOf Me.SetTextBoxX)
 
-        Dim r As IAsyncResult = ctl.BeginInvoke(delegateAddItem, o)
+        Dim r As IAsyncResult = ctl.BeginInvoke(delegateSetTextBox, o)
         ctl.EndInvoke(r)
     End Sub
 
