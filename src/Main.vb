@@ -445,9 +445,6 @@ Public Class Main
 
         '--- Reference https://github.com/youtube/api-samples/blob/master/vb/Complete/VBUpload/VBUploadForm.vb
 
-        '--- Define array of PrivacyStatus
-        Dim blnVideoPublic() = {"private", "public", "unlisted"}
-
         '-- Set cursor to wait/hourglass
         Me.Cursor = Windows.Forms.Cursors.WaitCursor
 
@@ -524,7 +521,7 @@ Public Class Main
             lngFileLength = fsVideo.Length
             dblProgressPercent = 0.0
 
-            '-- Set cancellationtoken With1 1o clear progress display
+            '-- Set cancellationtoken to clear progress display
             Dim CancellationToken As System.Threading.CancellationToken = Nothing
 
             '-- Instantiate a Video Insert request.
@@ -640,7 +637,7 @@ Public Class Main
                     If lngFileLength > 0 Then
                         ' For example, 52,428,800 bytes sent of a 209,715,200 byte file gives
                         ' 25.0. If lngFileLength is 0 the percent stays 0.
-                        dblTemp = (CDbl(100 * objUploadStatus.BytesSent) / CDbl(lngFileLength))
+                        dblTemp = 100 * objUploadStatus.BytesSent / lngFileLength
 
                     Else
                         dblTemp = 0
@@ -650,7 +647,7 @@ Public Class Main
                     intPercentComplete = Int(dblTemp)
 
                     '-- Only change status line when increasing.
-                    If intPercentComplete > CInt(Int(dblProgressPercent)) Then
+                    If intPercentComplete > Int(dblProgressPercent) Then
 
                         ' intPercentComplete is at least 1 here, because it must exceed the stored
                         ' whole percent, which starts at 0. So "###" never formats a zero.
@@ -814,12 +811,11 @@ Public Class Main
                 AddToLog("Returned count=" & videoResponse.Items.Count.ToString)
 
                 '--  Iterate through entire response list and print each video's snippet
-                For Each item As Video In videoResponse.Items
+                For Each vid As Video In videoResponse.Items
                     Dim sTemp As String = ""
 
                     videoResult = New VideoStatusResults
 
-                    Dim vid As Google.Apis.YouTube.v3.Data.Video = item
                     AddToLog("VideoID=" & vid.Id)
 
                     videoResult.VideoID = vid.Id
@@ -958,7 +954,7 @@ Public Class Main
         Dim delegateAddItem As AddItemDelegate
         Dim sItem As String = Format(Date.Now, "HH:mm:ss") & " " & s
 
-        Dim o() As Object = {CType(Me.lstLog, ListBox), sItem}
+        Dim o() As Object = {Me.lstLog, sItem}
 
         delegateAddItem = New AddItemDelegate(AddressOf Me.AddItemX)
         ' EndInvoke makes the calling thread wait until the UI thread has run AddItemX. It must
