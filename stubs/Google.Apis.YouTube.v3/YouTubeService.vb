@@ -125,12 +125,17 @@ Namespace Google.Apis.YouTube.v3
 
             ''' <summary>
             ''' The core raises its first progress event on the calling thread. Under Mono a handler that
-            ''' calls Control.EndInvoke on the UI thread waits forever, so the upload starts on the
-            ''' thread pool, where the core raises all its later events anyway.
+            ''' calls Control.EndInvoke on the UI thread waits forever, so the upload and each resume
+            ''' start on the thread pool. A resume's failure may be raised on the calling thread too,
+            ''' when the request fails before the core first waits.
             ''' </summary>
             Public Shadows Function UploadAsync(cancellationToken As CancellationToken) As Task(Of IUploadProgress)
                 If resumeUri Is Nothing Then Return Task.Run(Function() MyBase.UploadAsync(cancellationToken))
                 Return Task.Run(Function() ResumeAsync(resumeUri, cancellationToken))
+            End Function
+
+            Public Overloads Function ResumeAsync(cancellationToken As CancellationToken) As Task(Of IUploadProgress)
+                Return Task.Run(Function() MyBase.ResumeAsync(cancellationToken))
             End Function
         End Class
 
